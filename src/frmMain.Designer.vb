@@ -118,6 +118,7 @@ Partial Public Class frmMain
         Me.Controls.Add(Me.pnlInputScore)
         Me.Controls.Add(Me.lblTimer)
         Me.Menu = Me.mnuMain
+        Me.ClientSize = New System.Drawing.Size(240, 268)
         Me.Text = "Hangman : Death Row"
 
     End Sub
