@@ -224,16 +224,19 @@ Partial Public Class frmMain
     Sub ShowHighscore()
         GameStatus = HIGHSCORE
         lblTimer.Visible = False
+        tmrMain.Enabled = False
         DrawScreen()
     End Sub
     Sub ShowCredits()
         GameStatus = CREDITS
         lblTimer.Visible = False
+        tmrMain.Enabled = False
         DrawScreen()
     End Sub
     Sub ShowMainScreen()
         GameStatus = STOPPLAY
         lblTimer.Visible = False
+        tmrMain.Enabled = False
         DrawScreen()
     End Sub
     Sub DrawCensored()
@@ -477,6 +480,7 @@ Partial Public Class frmMain
                         GameStatus = PLAYING
                         DrawScreen()
                         If Tries = 0 Then
+                            tmrMain.Enabled = False
                             GameStatus = LOSE
                             DrawScreen()
                         End If
@@ -491,6 +495,7 @@ Partial Public Class frmMain
                             End If
                         Next
                         If Not found Then
+                            tmrMain.Enabled = False
                             GameStatus = NEXTLEVEL
                             DrawScreen()
                         End If
@@ -542,7 +547,9 @@ Partial Public Class frmMain
         ' Shows two digits, so 9 seconds reads "09".
         lblTimer.Text = ("00" & Time.ToString).Substring(("00" & Time.ToString).Length - 2)
         If Time = 0 Then
+            tmrMain.Enabled = False
             GameStatus = LOSE
+            DrawScreen()
         End If
     End Sub
 
