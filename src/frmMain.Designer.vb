@@ -87,7 +87,7 @@ Partial Public Class frmMain
         Me.lblTimer.Font = New System.Drawing.Font("Tahoma", 9.0!, System.Drawing.FontStyle.Bold)
         Me.lblTimer.ForeColor = System.Drawing.Color.SaddleBrown
         Me.lblTimer.Location = New System.Drawing.Point(180, 253)
-        Me.lblTimer.Size = New System.Drawing.Size(20, 13)
+        Me.lblTimer.Size = New System.Drawing.Size(20, 15)
         Me.lblTimer.Text = "99"
         Me.lblTimer.Visible = False
         Me.pnlInputScore.Controls.Add(Me.Label3)
