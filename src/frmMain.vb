@@ -236,7 +236,6 @@ Partial Public Class frmMain
     Sub ShowMainScreen()
         GameStatus = STOPPLAY
         lblTimer.Visible = False
-        tmrMain.Enabled = False
         DrawScreen()
     End Sub
     Sub DrawCensored()

@@ -168,6 +168,7 @@ Public Class frmMainTests
         For Each level In {(6, "20"), (7, "15"), (10, "15")}
             SetField(form, "Level", level.Item1 - 1)
             TapAllLetters(form, CStr(GetField(form, "Word")))
+            Assert.False(form.tmrMain.Enabled)
             Tap(form, 120, 100)
             Assert.Equal(level.Item2, form.lblTimer.Text)
         Next
