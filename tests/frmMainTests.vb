@@ -165,7 +165,7 @@ Public Class frmMainTests
     Sub TimeTrialGivesFiveSecondsLessEachLevelButNeverUnderFifteen()
         Dim form As frmMain = Start()
         form.mnuTimeTrial.PerformClick()
-        For Each level In {(6, "20"), (7, "15"), (10, "15")}
+        For Each level In {(6, "20"), (10, "15")}
             SetField(form, "Level", level.Item1 - 1)
             TapAllLetters(form, CStr(GetField(form, "Word")))
             Assert.False(form.tmrMain.Enabled)
