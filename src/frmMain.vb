@@ -145,13 +145,13 @@ Partial Public Class frmMain
                 End If
                 mnuSound.Checked = IsUsingSound
             ElseIf i >= 3 And i <= 5 Then
-                ' The name is everything before the first semicolon and the score is everything
-                ' after it.
-                HighEGName(i - 2) = strRead.Substring(0, strRead.IndexOf(";"))
-                HighEGScore(i - 2) = CInt(strRead.Substring(strRead.IndexOf(";") + 1))
+                ' The name is everything before the last semicolon and the score is everything
+                ' after it, so a name may hold a semicolon.
+                HighEGName(i - 2) = strRead.Substring(0, strRead.LastIndexOf(";"))
+                HighEGScore(i - 2) = CInt(strRead.Substring(strRead.LastIndexOf(";") + 1))
             ElseIf i >= 6 And i <= 8 Then
-                HighTTName(i - 5) = strRead.Substring(0, strRead.IndexOf(";"))
-                HighTTScore(i - 5) = CInt(strRead.Substring(strRead.IndexOf(";") + 1))
+                HighTTName(i - 5) = strRead.Substring(0, strRead.LastIndexOf(";"))
+                HighTTScore(i - 5) = CInt(strRead.Substring(strRead.LastIndexOf(";") + 1))
             End If
             strRead = sr.ReadLine
             i += 1

@@ -188,11 +188,12 @@ Public Class frmMainTests
 
         form.txtName.Focus()
         Assert.True(form.sip.Enabled)
-        form.txtName.Text = "ZOE"
+        form.txtName.Text = "ZO;E"
         form.btnOK.PerformClick()
         Assert.False(form.sip.Enabled)
         Assert.Equal("HIGHSCORE", Status(form))
-        Assert.Equal({"100", "0", "AAA;500", "BBB;400", "ZOE;" & score, "DDD;100", "EEE;90", "FFF;80"}, IO.File.ReadAllLines("Setting.dat"))
+        Assert.Equal({"100", "0", "AAA;500", "BBB;400", "ZO;E;" & score, "DDD;100", "EEE;90", "FFF;80"}, IO.File.ReadAllLines("Setting.dat"))
+        Assert.Equal("ZO;E", CType(GetField(Start(), "HighEGName"), String())(3))
     End Sub
 
     <Fact>
