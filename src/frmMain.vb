@@ -279,7 +279,7 @@ Partial Public Class frmMain
 
             gxOff.DrawString("Clue : " & Clue, New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.SaddleBrown), 45, 200)
 
-            If Word.Length <= 16 Then
+            If Word.Length <= 16 Or Word.IndexOf(" ") < 0 Then
                 For i As Integer = 0 To Word.Length - 1
                     If Not WordCharShow(i) And GameStatus = PLAYING Then
                         ' Each character takes 9 pixels and the row is centred on x = 120. A
@@ -299,7 +299,7 @@ Partial Public Class frmMain
                 ' Whole space-separated words move to the first line until it passes 16
                 ' characters. For "ABCDEFGH IJKLMNOP QRS" the first line becomes "ABCDEFGH
                 ' IJKLMNOP" (17) and the second "QRS", at Word indexes 18 to 20.
-                While words1.Length <= 16 And words2.IndexOf(" ") > 0
+                While words1.Length <= 16 And words2.IndexOf(" ") >= 0
                     words1 = words1 & words2.Substring(0, words2.IndexOf(" ")) & " "
                     words2 = words2.Substring(words2.IndexOf(" ") + 1)
                 End While
@@ -635,7 +635,8 @@ Partial Public Class frmMain
                     stream = New IO.StreamReader(strAppPath & "Custom.txt")
                     Do
                         temp = stream.ReadLine
-                        If temp Is Nothing Then Continue Do
+                        ' Only "clue;word" lines whose word fits WordCharShow are kept.
+                        If temp Is Nothing OrElse temp.IndexOf(";") < 0 OrElse temp.Length - temp.IndexOf(";") - 1 > WordCharShow.Length Then Continue Do
                         WordListCountCustom += 1
                         WordList(WordListCountCustom) = temp
                     Loop Until temp Is Nothing Or WordListCountCustom > 20000

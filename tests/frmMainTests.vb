@@ -253,20 +253,24 @@ Public Class frmMainTests
         form.mnuCustom.PerformClick()
         Assert.Equal(preset, GetField(form, "WordListCount"))
 
-        IO.File.WriteAllLines("Custom.txt", {"Colour;magenta", "Tree;OAK"})
+        IO.File.WriteAllLines("Custom.txt", {"Colour;magenta", "Tree;OAK", "ELEPHANT", "Long;ABCDEFGHIJKLMNOPQRST", _
+                                             "Saying; THE QUICK BROWN FOX", "Saying;THE QUICK BROWN FOX JUMPS OVER IT"})
         form = Start()
-        Dim draws As Func(Of List(Of String)) = Function() Enumerable.Range(1, 200).Select( _
+        Dim draws As Func(Of List(Of String)) = Function() Enumerable.Range(1, 400).Select( _
             Function(i)
                 form.mnuEasyGame.PerformClick()
                 Return CStr(GetField(form, "Word"))
             End Function).ToList
         form.mnuCustom.PerformClick()
-        Assert.Contains("MAGENTA", draws())
+        Dim words As List(Of String) = draws()
+        Assert.Contains("MAGENTA", words)
+        Assert.Contains("ABCDEFGHIJKLMNOPQRST", words)
+        Assert.Contains(" THE QUICK BROWN FOX", words)
         form.mnuCustom.PerformClick()
         Assert.DoesNotContain("MAGENTA", draws())
         IO.File.WriteAllLines("Custom.txt", {"Bird;OWL"})
         form.mnuCustom.PerformClick()
-        Assert.Equal(preset + 2, GetField(form, "WordListCount"))
+        Assert.Equal(preset + 4, GetField(form, "WordListCount"))
     End Sub
 
     <Fact>
