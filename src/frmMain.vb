@@ -478,7 +478,7 @@ Partial Public Class frmMain
                         End While
                         GameStatus = PLAYING
                         DrawScreen()
-                        If Tries = 0 Then
+                        If Tries = 0 Or Time = 0 Then
                             tmrMain.Enabled = False
                             GameStatus = LOSE
                             DrawScreen()

@@ -159,6 +159,12 @@ Public Class frmMainTests
         form.mnuTimeTrial.PerformClick()
         form.mnuHighScore.PerformClick()
         Assert.False(form.tmrMain.Enabled)
+
+        form.mnuTimeTrial.PerformClick()
+        SetField(form, "Time", 1)
+        form.tmrMain.Interval = 100
+        TapLetter(form, Misses(form).First)
+        Assert.Equal("LOSE", Status(form))
     End Sub
 
     <Fact>
