@@ -415,7 +415,7 @@ Partial Public Class frmMain
     ''' Every frame is composed in the offscreen bitmap and copied to the form here.
     ''' </summary>
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
-        DrawScreen()
+        e.Graphics.DrawImage(bmpOff, 0, 0, Me.ClientRectangle, GraphicsUnit.Pixel)
     End Sub
 
     Private Sub frmMain_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
