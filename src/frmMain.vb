@@ -186,7 +186,7 @@ Partial Public Class frmMain
         ' Score resets only at level 1, so it carries across levels of one game.
         If Level = 1 Then Score = 0
         ' Picks an index from 1 to WordListCount, because slot 0 of WordList is never filled.
-        Dim Number As Integer = CInt(Int(WordListCount * Rnd() + 1))
+        Dim Number As Integer = Int(WordListCount * Rnd() + 1)
         ' Each list line must be "clue;word", split at its first semicolon. The word is uppercased
         ' so it can be compared with the tapped letters A to Z.
         Word = WordList(Number).Substring(WordList(Number).IndexOf(";") + 1).ToUpper
@@ -284,11 +284,11 @@ Partial Public Class frmMain
                     If Not WordCharShow(i) And GameStatus = PLAYING Then
                         ' Each character takes 9 pixels and the row is centred on x = 120. A
                         ' 10-character word starts at 120 - 45 = 75.
-                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * Word.Length / 2 + 9 * i), 173)
+                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * Word.Length / 2 + 9 * i, 173)
                     ElseIf Not WordCharShow(i) And GameStatus = LOSE Then
-                        gxOff.DrawString(Word.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), CSng(120 - 9 * Word.Length / 2 + 9 * i), 173)
+                        gxOff.DrawString(Word.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), 120 - 9 * Word.Length / 2 + 9 * i, 173)
                     Else
-                        gxOff.DrawString(Word.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * Word.Length / 2 + 9 * i), 173)
+                        gxOff.DrawString(Word.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * Word.Length / 2 + 9 * i, 173)
                     End If
 
                 Next
@@ -306,11 +306,11 @@ Partial Public Class frmMain
                 words1 = words1.Substring(0, words1.Length - 1)
                 For i As Integer = 0 To words1.Length - 1
                     If Not WordCharShow(i) And GameStatus = PLAYING Then
-                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * words1.Length / 2 + 9 * i), 167)
+                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * words1.Length / 2 + 9 * i, 167)
                     ElseIf Not WordCharShow(i) And GameStatus = LOSE Then
-                        gxOff.DrawString(words1.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), CSng(120 - 9 * words1.Length / 2 + 9 * i), 167)
+                        gxOff.DrawString(words1.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), 120 - 9 * words1.Length / 2 + 9 * i, 167)
                     Else
-                        gxOff.DrawString(words1.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * words1.Length / 2 + 9 * i), 167)
+                        gxOff.DrawString(words1.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * words1.Length / 2 + 9 * i, 167)
                     End If
 
                 Next
@@ -318,11 +318,11 @@ Partial Public Class frmMain
                     ' Second-line characters come after the first-line text plus the one space
                     ' dropped at the break, so their index in Word is words1.Length + i + 1.
                     If Not WordCharShow(words1.Length + i + 1) And GameStatus = PLAYING Then
-                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * words2.Length / 2 + 9 * i), 180)
+                        gxOff.DrawString("_", New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * words2.Length / 2 + 9 * i, 180)
                     ElseIf Not WordCharShow(words1.Length + i + 1) And GameStatus = LOSE Then
-                        gxOff.DrawString(words2.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), CSng(120 - 9 * words2.Length / 2 + 9 * i), 180)
+                        gxOff.DrawString(words2.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.White), 120 - 9 * words2.Length / 2 + 9 * i, 180)
                     Else
-                        gxOff.DrawString(words2.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), CSng(120 - 9 * words2.Length / 2 + 9 * i), 180)
+                        gxOff.DrawString(words2.Chars(i), New Font("Arial", 8, FontStyle.Bold), New SolidBrush(Color.Black), 120 - 9 * words2.Length / 2 + 9 * i, 180)
                     End If
 
                 Next
@@ -440,8 +440,8 @@ Partial Public Class frmMain
             ' This grid geometry must match the one used for the chosen-letter marks in
             ' DrawScreen.
             If e.X >= 35 And e.X < 35 + 15 * 9 And e.Y > 218 And e.Y < 218 + 17 * 3 Then
-                Dim charX As Integer = CInt(Int((e.X - 35) / 15) + 1)
-                Dim charY As Integer = CInt(Int((e.Y - 218) / 17) + 1)
+                Dim charX As Integer = Int((e.X - 35) / 15) + 1
+                Dim charY As Integer = Int((e.Y - 218) / 17) + 1
                 Dim i As Integer
                 ' Cells run row by row, nine per row, so i goes from 1 for A to 26 for Z. A tap at
                 ' (80, 240) gives column 4, row 2, i = 13, the letter M. The 27th cell is empty
