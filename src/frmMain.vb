@@ -102,7 +102,6 @@ Partial Public Class frmMain
         Catch ex As Exception
             MsgBox("Wordlist cannot be loaded")
             Exit Sub
-        Finally
         End Try
 
         GameStatus = STOPPLAY
